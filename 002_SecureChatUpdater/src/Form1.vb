@@ -48,8 +48,8 @@ Public Class Form1
         Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
         Dim percentage As Double = (bytesIn / totalBytes) * 100
 
-        Application.DoEvents()
         ProgressBar.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+        Application.DoEvents()
         btnStartDownload.Text = "Update in Progress"
 
     End Sub
@@ -200,6 +200,7 @@ Public Class Form1
         'Lbl2 - Last Version
 
         CheckVersion()
+        CheckIfRunning()
 
         If MainAppisNotClosed = True Then
             'App is Running
