@@ -49,8 +49,8 @@ Public Class Form1
         Dim percentage As Double = (bytesIn / totalBytes) * 100
 
         ProgressBar.Value = Integer.Parse(Math.Truncate(percentage).ToString())
-        Application.DoEvents()
         btnStartDownload.Text = "Update in Progress"
+        Application.DoEvents()
 
     End Sub
 
