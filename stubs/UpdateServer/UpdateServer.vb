@@ -14,7 +14,9 @@ Module UpdateServer
             Using client As TcpClient = listener.AcceptTcpClient(), stream As NetworkStream = client.GetStream()
                 Dim reader As New StreamReader(stream, Encoding.ASCII)
                 ' The request line names the whole URL, e.g. "GET http://updates.example/ver.txt HTTP/1.1".
-                Dim target As New Uri(New Uri("http://updates.example/"), reader.ReadLine().Split(" "c)(1))
+                Dim request As String = reader.ReadLine()
+                If request Is Nothing Then Continue Do
+                Dim target As New Uri(New Uri("http://updates.example/"), request.Split(" "c)(1))
                 Do While reader.ReadLine() <> ""
                 Loop
                 Dim file As String = Path.Combine(args(0), Uri.UnescapeDataString(target.AbsolutePath.TrimStart("/"c)))
