@@ -1,7 +1,6 @@
 ' Stand-in for the update server behind http://updates.example/: serves the files of a folder
 ' on 127.0.0.1. Clients reach it as their HTTP proxy (http_proxy=http://127.0.0.1:PORT).
 ' Usage: UpdateServer.exe FOLDER PORT
-Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 Imports System.Text
