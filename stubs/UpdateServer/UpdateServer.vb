@@ -19,8 +19,9 @@ Module UpdateServer
                 Do While reader.ReadLine() <> ""
                 Loop
                 Dim file As String = Path.Combine(args(0), Uri.UnescapeDataString(target.AbsolutePath.TrimStart("/"c)))
-                Dim body As Byte() = If(System.IO.File.Exists(file), System.IO.File.ReadAllBytes(file), New Byte() {})
-                Dim status As String = If(System.IO.File.Exists(file), "200 OK", "404 Not Found")
+                Dim found As Boolean = System.IO.File.Exists(file)
+                Dim body As Byte() = If(found, System.IO.File.ReadAllBytes(file), New Byte() {})
+                Dim status As String = If(found, "200 OK", "404 Not Found")
                 Dim head As Byte() = Encoding.ASCII.GetBytes("HTTP/1.1 " & status & vbCrLf & "Content-Length: " & body.Length & vbCrLf & "Connection: close" & vbCrLf & vbCrLf)
                 stream.Write(head, 0, head.Length)
                 stream.Write(body, 0, body.Length)
