@@ -8,8 +8,13 @@ Public Class UpdaterTests
     Private ReadOnly answering As Timer = AnswerMessageBoxes(Function() answer, asked)
     Private chat As Process
 
+    ' Nothing leaves the file out, so the server answers 404.
     Private Shared Sub Publish(ByVal name As String, ByVal content As String)
-        File.WriteAllText(Path.Combine(Published, name), content)
+        If content Is Nothing Then
+            File.Delete(Path.Combine(Published, name))
+        Else
+            File.WriteAllText(Path.Combine(Published, name), content)
+        End If
     End Sub
 
     Private Function Button() As Button
@@ -19,12 +24,13 @@ Public Class UpdaterTests
     <Theory>
     <InlineData("1.0.0.0", "Your Version is Current - Exit")>
     <InlineData("", "Update Server Unavailable - Exit")>
+    <InlineData(Nothing, "Update Server Unavailable - Exit")>
     <InlineData("2.0.0.0", "Click to Update")>
     Public Sub Load_ComparesVersionsAndAnExitStateCloses(ByVal remote As String, ByVal expected As String)
         Publish("ver.txt", remote)
         form.Show()
         Assert.Equal("1.0.0.0", form.Controls("lblCurrent").Text)
-        Assert.Equal(remote, form.Controls("lblRemote").Text)
+        Assert.Equal(If(remote, ""), form.Controls("lblRemote").Text)
         Assert.Equal(expected, Button().Text)
         Button().PerformClick()
         Assert.Equal(expected.EndsWith("Exit"), form.IsDisposed)
@@ -61,11 +67,13 @@ Public Class UpdaterTests
         Assert.Equal("2.0.0.0", FileVersionInfo.GetVersionInfo(Path.Combine(folder, "SecureChat.exe")).FileVersion)
     End Sub
 
-    <Fact>
-    Public Sub ClickToUpdate_WithABadChecksumGivesUpAndKeepsSecureChat()
+    <Theory>
+    <InlineData("0")>
+    <InlineData(Nothing)>
+    Public Sub ClickToUpdate_WithABadOrMissingChecksumGivesUpAndKeepsSecureChat(ByVal checksum As String)
         File.Copy(SecureChatBuild("2.0"), Path.Combine(Published, "SecureChat-2.0.exe"), True)
         Publish("ver.txt", "2.0.0.0")
-        Publish("summ.txt", "0")
+        Publish("summ.txt", checksum)
         Publish("downlinks/Links.txt", "http://updates.example/SecureChat-2.0.exe" & vbCrLf)
         form.Show()
         Button().PerformClick()

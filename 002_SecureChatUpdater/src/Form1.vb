@@ -79,9 +79,13 @@ Public Class Form1
             currentCheckSum = Convert.ToString(checkSum)
 
             Dim remoteCheckSum As String = ""
-            Using client As New WebClient()
-                remoteCheckSum = client.DownloadString("http://updates.example/summ.txt")
-            End Using
+            Try
+                Using client As New WebClient()
+                    remoteCheckSum = client.DownloadString("http://updates.example/summ.txt")
+                End Using
+            Catch ex As Exception
+                ' Checksum unavailable - retry with the next link
+            End Try
 
             If remoteCheckSum = currentCheckSum Then
                 'GOOD - Continue
@@ -349,12 +353,16 @@ Public Class Form1
             ' File Doesnt Exist - this should not happen!
         End Try
 
-        Dim remoteVersion As String
+        Dim remoteVersion As String = ""
 
         ' Check the version form the internet
-        Using client As New WebClient()
-            remoteVersion = client.DownloadString("http://updates.example/ver.txt")
-        End Using
+        Try
+            Using client As New WebClient()
+                remoteVersion = client.DownloadString("http://updates.example/ver.txt")
+            End Using
+        Catch ex As Exception
+            ' Server unreachable - Update Server Unavailable
+        End Try
 
         If remoteVersion = "major" Then
             'MAJOR UPGRADE on the way - go and re-download the files
