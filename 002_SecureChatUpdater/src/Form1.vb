@@ -204,6 +204,7 @@ Public Class Form1
         'Lbl2 - Last Version
 
         CheckVersion()
+        If Me.IsDisposed Then Exit Sub
         CheckIfRunning()
 
         If MainAppisNotClosed = True Then
@@ -369,6 +370,7 @@ Public Class Form1
             Dim newVmajor = MessageBox.Show("Major update available - Manual update required", "SecureChat Updater", MessageBoxButtons.OK)
             If newVmajor = DialogResult.OK Then
                 Me.Dispose()
+                Exit Sub
             End If
         End If
 
