@@ -48,7 +48,7 @@ Public Class Form1
         Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
         Dim percentage As Double = (bytesIn / totalBytes) * 100
 
-        ProgressBar.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+        If totalBytes > 0 Then ProgressBar.Value = Integer.Parse(Math.Truncate(percentage).ToString())
         btnStartDownload.Text = "Update in Progress"
         Application.DoEvents()
 
