@@ -58,8 +58,8 @@ Public Class Form1
 
         End If
 
-        Dim tURL As String = Environment.CurrentDirectory
-        Dim tStartupPath As String = tURL & "\SecureChat.exe"
+        Dim tCurrentDirectory As String = Environment.CurrentDirectory
+        Dim tStartupPath As String = tCurrentDirectory & "\SecureChat.exe"
 
         ' The path is resolved from the current directory, not the executable's folder.
         Process.Start(tStartupPath, 1)
@@ -76,13 +76,13 @@ Public Class Form1
             Dim chatProcesses() As Process = Process.GetProcessesByName("securechat")
             NewProcess = True
 
-            For Each VARIABLE As Process In chatProcesses
+            For Each chatProcess As Process In chatProcesses
                 NewProcess = False
-                If VARIABLE.MainWindowTitle = "" Then
+                If chatProcess.MainWindowTitle = "" Then
 
-                    VARIABLE.Kill()
-                    Dim tURL As String = Environment.CurrentDirectory
-                    Dim tStartupPath As String = tURL & "\SecureChat.exe"
+                    chatProcess.Kill()
+                    Dim tCurrentDirectory As String = Environment.CurrentDirectory
+                    Dim tStartupPath As String = tCurrentDirectory & "\SecureChat.exe"
 
 
                     Threading.Thread.Sleep(3000)
