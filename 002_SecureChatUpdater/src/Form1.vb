@@ -23,8 +23,8 @@ Public Class Form1
 
         If btnStartDownload.Text = "Update Complete - Run SecureChat" Then
 
-            Dim allAppData As String = Environment.CurrentDirectory
-            Dim MainApp As String = allAppData & "\SecureChat.exe"
+            Dim currentDirectory As String = Environment.CurrentDirectory
+            Dim MainApp As String = currentDirectory & "\SecureChat.exe"
 
             Process.Start(MainApp)
             Me.Dispose()
@@ -62,9 +62,9 @@ Public Class Form1
 
             'Check Checksum and Start Update
 
-            Dim allAppData As String = Environment.CurrentDirectory
-            Dim MainApp As String = allAppData & "\SecureChat.exe"
-            Dim NewApp As String = allAppData & "\SecureChat.upd"
+            Dim currentDirectory As String = Environment.CurrentDirectory
+            Dim MainApp As String = currentDirectory & "\SecureChat.exe"
+            Dim NewApp As String = currentDirectory & "\SecureChat.upd"
             Dim TestArr As Byte()
 
             TestArr = ReadByteArray(NewApp)
@@ -246,7 +246,7 @@ Public Class Form1
         'Based on my server version
         RemoteFile(0) = "http://updates.example/downlinks/Links.txt"
 
-        Dim allAppData As String
+        Dim currentDirectory As String
         Dim UpdDown As String
         Dim NewApp As String
         Dim UpdContent As String
@@ -290,8 +290,8 @@ Public Class Form1
         End If
 
 
-        allAppData = Environment.CurrentDirectory
-        NewApp = allAppData & "\SecureChat.upd"
+        currentDirectory = Environment.CurrentDirectory
+        NewApp = currentDirectory & "\SecureChat.upd"
         UpdDown = RemoteFile(urlNumber)
 
         AddHandler client.DownloadProgressChanged, AddressOf client_ProgressChanged
@@ -342,8 +342,8 @@ Public Class Form1
         'IF - YES - compare the files and decide to download - IF OK
         'IF NO - go and download
 
-        Dim allAppData As String = Environment.CurrentDirectory
-        Dim MainApp As String = allAppData & "\SecureChat.exe"
+        Dim currentDirectory As String = Environment.CurrentDirectory
+        Dim MainApp As String = currentDirectory & "\SecureChat.exe"
 
         Dim currentV As String = ""
 
