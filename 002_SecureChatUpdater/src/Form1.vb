@@ -44,11 +44,11 @@ Public Class Form1
 
     Private Sub client_ProgressChanged(ByVal sender As System.Object, ByVal e As System.Net.DownloadProgressChangedEventArgs)
 
-        Dim bytesIn As Double = Double.Parse(e.BytesReceived.ToString())
-        Dim totalBytes As Double = Double.Parse(e.TotalBytesToReceive.ToString())
+        Dim bytesIn As Double = e.BytesReceived
+        Dim totalBytes As Double = e.TotalBytesToReceive
         Dim percentage As Double = (bytesIn / totalBytes) * 100
 
-        If totalBytes > 0 Then ProgressBar.Value = Integer.Parse(Math.Truncate(percentage).ToString())
+        If totalBytes > 0 Then ProgressBar.Value = CInt(Math.Truncate(percentage))
         btnStartDownload.Text = "Update in Progress"
         Application.DoEvents()
 
@@ -103,7 +103,6 @@ Public Class Form1
 
                     Dim running() As Process = Process.GetProcessesByName("securechat")
                     Dim ka As Process
-                    Dim bT As Boolean = True
 
                     For Each ka In running
                         ka.Kill()
@@ -349,7 +348,7 @@ Public Class Form1
 
         Try
             Dim MyFileV As FileVersionInfo = FileVersionInfo.GetVersionInfo(MainApp)
-            currentV = MyFileV.FileVersion.ToString
+            currentV = MyFileV.FileVersion
         Catch ex As Exception
             ' File Doesnt Exist - this should not happen!
         End Try
